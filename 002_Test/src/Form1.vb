@@ -133,7 +133,7 @@ Public Class Form1
         Filename = MModul.FullyQualifiedName
         ' This keeps the folder of the running module, so C:\Tools\Test.exe gives
         ' C:\Tools\Log.txt.
-        Filename = Filename.Substring(0, Filename.LastIndexOf("\")) & "\Log.txt"
+        Filename = Filename.Substring(0, Filename.LastIndexOf(IO.Path.DirectorySeparatorChar)) & IO.Path.DirectorySeparatorChar & "Log.txt"
 
 
         fFile = FreeFile()
