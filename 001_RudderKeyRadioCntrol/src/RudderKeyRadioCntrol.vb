@@ -123,7 +123,7 @@ Public Class RudderKeyRadioCntrol
                     Else
                         ' Drops text up to and including the "C", so the next search skips this
                         ' header.
-                        UsartString = Mid(UsartString, ComSign + 1, Len(UsartString) - ComSign - 1) 'Мусор удаляется до появления слова Сom
+                        UsartString = Mid(UsartString, ComSign + 1, Len(UsartString) - ComSign) 'Мусор удаляется до появления слова Сom
                     End If
 
 
