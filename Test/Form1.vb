@@ -29,28 +29,28 @@ Public Class Form1
         Else
             ' A code not listed here leaves TextBox1 as it was, and that text is still added to
             ' the list.
-            If value = 5 Then
+            If value = KeyType.Prev Then
                 TextBox1.Text = "Prev"
-            ElseIf value = 6 Then
+            ElseIf value = KeyType.PrevPlus Then
                 TextBox1.Text = "Prev+"
-            ElseIf value = 7 Then
+            ElseIf value = KeyType.Nxt Then
                 TextBox1.Text = "Next"
 
-            ElseIf value = 8 Then
+            ElseIf value = KeyType.NxtPlus Then
                 TextBox1.Text = "Next+"
-            ElseIf value = 1 Then
+            ElseIf value = KeyType.Mode Then
                 TextBox1.Text = "Mode"
-            ElseIf value = 2 Then
+            ElseIf value = KeyType.ModePlus Then
                 TextBox1.Text = "Mode+"
-            ElseIf value = 10 Then
+            ElseIf value = KeyType.EnCoderDown Then
                 TextBox1.Text = "EnCoderDown "
-            ElseIf value = 9 Then
+            ElseIf value = KeyType.EnCoderUp Then
                 TextBox1.Text = "EnCoderUp"
-            ElseIf value = 4 Then
+            ElseIf value = KeyType.VolDown Then
                 TextBox1.Text = "VolDown"
-            ElseIf value = 3 Then
+            ElseIf value = KeyType.VolUp Then
                 TextBox1.Text = "VolUp"
-            ElseIf value = 11 Then
+            ElseIf value = KeyType.Mute Then
                 TextBox1.Text = "Mute"
 
             End If
